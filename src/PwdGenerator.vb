@@ -3,13 +3,11 @@ Public Class PwdGenerator
     Public Shared Function Generate(Optional ByVal MinimumLength As Integer = 10, Optional ByVal MaximumLength As Integer = 32, Optional ByVal IncSymbols As Boolean = True) As String
         Static _specialCharacters() As Char = {"!", "@", "$", "*", "-", ".", "_"}
 
-        Dim d = DateTime.Now
-        Dim dTickString As String = d.Ticks.ToString
+        Dim dTickString As String = String.Empty
         Dim randNumWorkList As New List(Of String)
         Dim strChunk As String = String.Empty
         Dim idx As Integer = 0
 
-        Dim randObj As New Random(1)
         Dim RandomNumber As Integer = 0
 
         Static lastSpecial As Integer = 0
@@ -22,8 +20,6 @@ Public Class PwdGenerator
             Throw New ApplicationException("Maximum length must greater than or equal to Minimum length.")
         End If
 
-        dTickString = dTickString.Replace(" ", "")
-        dTickString = String.Empty
         For digit As Integer = 1 To 16
             dTickString &= NextSecureInt(10).ToString
         Next
@@ -56,7 +52,6 @@ Public Class PwdGenerator
                     ' RandomNumber is 0 to 25 here, so this group adds one or two characters.
                     dTickString &= RandomNumber.ToString
                 Case 3
-                    RandomNumber = RandomNumber Mod _specialCharacters.Length
                     Dim rnd As Integer = NextSecureInt(_specialCharacters.Length)
                     ' lastSpecial is Static, so a symbol never repeats the previous symbol,
                     ' even across calls.
