@@ -3,7 +3,7 @@ Public Class PwdGenerator
     Public Shared Function Generate(Optional ByVal MinimumLength As Integer = 10, Optional ByVal MaximumLength As Integer = 32, Optional ByVal IncSymbols As Boolean = True) As String
         Static _specialCharacters() As Char = {"!", "@", "$", "*", "-", ".", "_"}
 
-        Dim dTickString As String = String.Empty
+        Dim workString As String = String.Empty
         Dim randNumWorkList As New List(Of String)
         Dim strChunk As String = String.Empty
         Dim idx As Integer = 0
@@ -21,13 +21,13 @@ Public Class PwdGenerator
         End If
 
         For digit As Integer = 1 To 16
-            dTickString &= NextSecureInt(10).ToString
+            workString &= NextSecureInt(10).ToString
         Next
 
-        Dim tickchars = dTickString.ToCharArray
+        Dim digitChars = workString.ToCharArray
         ' Pairs the 16 digits into two-digit strings; the final pair stays in strChunk, giving
         ' 7 values per call.
-        For Each nChar As Char In tickchars
+        For Each nChar As Char In digitChars
             If strChunk = String.Empty OrElse strChunk.Length = 1 Then
                 strChunk &= nChar
             Else
@@ -38,19 +38,19 @@ Public Class PwdGenerator
 
         If IncSymbols Then nGroups = 4
 
-        dTickString = String.Empty
+        workString = String.Empty
 
         For idx = 0 To randNumWorkList.Count - 1
             RandomNumber = Convert.ToInt32(randNumWorkList(idx))
             RandomNumber = RandomNumber Mod 26
             Select Case idx Mod nGroups
                 Case 0
-                    dTickString &= Chr(Asc("a") + RandomNumber)
+                    workString &= Chr(Asc("a") + RandomNumber)
                 Case 1
-                    dTickString &= Chr(Asc("A") + RandomNumber)
+                    workString &= Chr(Asc("A") + RandomNumber)
                 Case 2
                     ' RandomNumber is 0 to 25 here, so this group adds one or two characters.
-                    dTickString &= RandomNumber.ToString
+                    workString &= RandomNumber.ToString
                 Case 3
                     Dim rnd As Integer = NextSecureInt(_specialCharacters.Length)
                     ' lastSpecial is Static, so a symbol never repeats the previous symbol,
@@ -59,19 +59,19 @@ Public Class PwdGenerator
                         rnd = NextSecureInt(_specialCharacters.Length)
                     Loop
                     lastSpecial = rnd
-                    dTickString &= _specialCharacters(rnd)
+                    workString &= _specialCharacters(rnd)
             End Select
         Next
 
         ' Truncating keeps the leading characters, so the group order (lowercase, uppercase,
         ' digit, symbol) always starts the result.
-        If dTickString.Length > MaximumLength Then dTickString = dTickString.Substring(0, MaximumLength)
+        If workString.Length > MaximumLength Then workString = workString.Substring(0, MaximumLength)
         ' Each recursive call asks for at most the missing count and returns at least one
         ' character, so the loop ends at exactly MinimumLength.
-        Do While dTickString.Length < MinimumLength
-            dTickString &= Generate(1, MinimumLength - dTickString.Length, IncSymbols)
+        Do While workString.Length < MinimumLength
+            workString &= Generate(1, MinimumLength - workString.Length, IncSymbols)
         Loop
-        Return dTickString
+        Return workString
     End Function
 
     Private Shared Function NextSecureInt(ByVal maxValue As Integer) As Integer
